@@ -123,7 +123,7 @@ Public Class ClientAppLogger
     End Sub
 
     Private Shared Sub WriteToEventLog(ByVal message As String, Optional ByVal EventType As EventLogEntryType = EventLogEntryType.Information)
-        Dim objEventLog As System.Diagnostics.EventLog
+        Dim objEventLog As System.Diagnostics.EventLog = Nothing
 
         Try
             objEventLog = New System.Diagnostics.EventLog
@@ -138,20 +138,21 @@ Public Class ClientAppLogger
                 objEventLog.Source = sSource
             Catch ex As Exception
                 Try
+                    objEventLog.Dispose()
                     objEventLog = New System.Diagnostics.EventLog("Application")
 
                     If Not (System.Diagnostics.EventLog.SourceExists(sSource)) Then
                         System.Diagnostics.EventLog.CreateEventSource(sSource, "Application")
                     End If
                     objEventLog.Source = sSource
-
-                    objEventLog.WriteEntry(message, EventType)
                 Catch exx As Exception
                 End Try
             End Try
 
             objEventLog.WriteEntry(message, EventType)
         Catch
+        Finally
+            If objEventLog IsNot Nothing Then objEventLog.Dispose()
         End Try
 
     End Sub

@@ -130,8 +130,10 @@ Public Class FileURLDownloader
     End Sub
 
     Public Sub DownloadFile()
-        _progressBar.Value = 0
+        If _progressBar IsNot Nothing Then _progressBar.Value = 0
 
+        Me.CancelDownload()
+        If _fileDownloader IsNot Nothing Then _fileDownloader.Dispose()
         _fileDownloader = New System.Net.WebClient
 
         _fileDownloader.DownloadFileAsync(Me.URL, Me.FileName)
@@ -154,7 +156,7 @@ Public Class FileURLDownloader
         Me._isDownloading = False
 
         If e.Error Is Nothing AndAlso Not e.Cancelled Then
-            _progressBar.Value = 100
+            If _progressBar IsNot Nothing Then _progressBar.Value = 100
             If Me.IsExecutedAfterDownloadCompleted Then
                 RaiseEvent DownloadFileCompleted(Me, e)
 
@@ -169,17 +171,17 @@ Public Class FileURLDownloader
     End Sub
 
     Private Sub _fileDownloader_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles _fileDownloader.DownloadProgressChanged
-        _progressBar.Value = e.ProgressPercentage
+        If _progressBar IsNot Nothing Then _progressBar.Value = e.ProgressPercentage
 
         RaiseEvent DownloadProgressChanged(Me, e)
     End Sub
 #End Region
 
 #Region "Process"
-    Private Sub ExecuteFile()
+    Private Async Sub ExecuteFile()
         If Not File.Exists(Me.FileName) Then Exit Sub
 
-        Dim _process As Process
+        Dim _process As Process = Nothing
 
         Try
             _process = New Process
@@ -191,7 +193,7 @@ Public Class FileURLDownloader
             End With
 
             If _process.Start Then
-                If Me.IsWaitingForExecutedProcess Then _process.WaitForExit()
+                If Me.IsWaitingForExecutedProcess Then Await _process.WaitForExitAsync()
 
                 RaiseEvent DownloadedFileExecutionCompleted(Me, New EventArgs)
             Else
@@ -202,6 +204,8 @@ Public Class FileURLDownloader
         Catch ex As Exception
             RaiseEvent DownloadedFileExecutionFailed(Me, New DownloadedFileExecutionFailedEventArgs(ex))
 
+        Finally
+            If _process IsNot Nothing Then _process.Dispose()
         End Try
 
     End Sub
