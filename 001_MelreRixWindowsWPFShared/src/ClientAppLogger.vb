@@ -42,7 +42,7 @@ Public Class ClientAppLogger
 
     Public Overloads Shared Sub AddLog(ByVal msg As String, ByVal logType As EnumLogType)
         Try
-            If Not ClientAppLogger.EventLogEnabled = False AndAlso Not String.IsNullOrWhiteSpace(ClientAppLogger.EventLogName) Then
+            If ClientAppLogger.EventLogEnabled AndAlso Not String.IsNullOrWhiteSpace(ClientAppLogger.EventLogName) Then
                 Select Case logType
                     Case EnumLogType.Error
                         WriteToEventLog(msg, EventLogEntryType.Error)
@@ -53,18 +53,15 @@ Public Class ClientAppLogger
                 End Select
             End If
 
-            If Not ClientAppLogger.TextFileLogEnabled = False AndAlso Not String.IsNullOrWhiteSpace(ClientAppLogger.LogFileName) Then
-                Dim logText As String = [String].Concat(DateAndTime.Now.ToString(), "; ")
+            If ClientAppLogger.TextFileLogEnabled AndAlso Not String.IsNullOrWhiteSpace(ClientAppLogger.LogFileName) Then
+                Dim logText As String = String.Concat(DateAndTime.Now.ToString(), "; ")
                 Select Case logType
                     Case EnumLogType.Warning
                         logText += "Warning;     "
-                        Exit Select
                     Case EnumLogType.Error
                         logText += "Error;       "
-                        Exit Select
                     Case Else
                         logText += "Information; "
-                        Exit Select
                 End Select
                 logText += msg
 
@@ -73,18 +70,17 @@ Public Class ClientAppLogger
             End If
 
 
-            If Not ClientAppLogger.UILogEnabled = False AndAlso ClientAppLogger.UILogTarget IsNot Nothing Then
-                Dim text As String = [String].Concat(DateAndTime.Now.ToString(), vbTab)
+            If ClientAppLogger.UILogEnabled AndAlso ClientAppLogger.UILogTarget IsNot Nothing Then
+                Dim text As String = String.Concat(DateAndTime.Now.ToString(), vbTab)
 
                 Select Case logType
                     Case EnumLogType.Warning
-                        text = [String].Concat(text, "Warning - ")
+                        text = String.Concat(text, "Warning - ")
                     Case EnumLogType.Error
-                        text = [String].Concat(text, "Error - ")
-                        Exit Select
+                        text = String.Concat(text, "Error - ")
                 End Select
 
-                text = [String].Concat(text, msg)
+                text = String.Concat(text, msg)
 
                 ClientAppLogger.UILogTarget.Dispatcher.Invoke(
                     Sub()
@@ -97,7 +93,7 @@ Public Class ClientAppLogger
                     End Sub)
 
             End If
-        Catch ex As Exception
+        Catch
 
         End Try
     End Sub
@@ -136,7 +132,7 @@ Public Class ClientAppLogger
                     System.Diagnostics.EventLog.CreateEventSource(sSource, ClientAppLogger.EventLogName)
                 End If
                 objEventLog.Source = sSource
-            Catch ex As Exception
+            Catch
                 Try
                     objEventLog.Dispose()
                     objEventLog = New System.Diagnostics.EventLog("Application")
@@ -145,7 +141,7 @@ Public Class ClientAppLogger
                         System.Diagnostics.EventLog.CreateEventSource(sSource, "Application")
                     End If
                     objEventLog.Source = sSource
-                Catch exx As Exception
+                Catch
                 End Try
             End Try
 
