@@ -61,7 +61,7 @@ Public Class WPFImageHelper
         ms.SetLength(fs.Length)
         ' SetLength sizes the buffer so the whole file is read straight into it. The Integer cast
         ' limits files to 2 GB.
-        fs.Read(ms.GetBuffer, 0, CType((fs.Length), Integer))
+        fs.Read(ms.GetBuffer, 0, CType(fs.Length, Integer))
         ms.Flush()
         fs.Close()
 
@@ -85,7 +85,7 @@ Public Class WPFImageHelper
         Dim fs As System.IO.FileStream = New System.IO.FileStream(imageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
 
         ms.SetLength(fs.Length)
-        fs.Read(ms.GetBuffer, 0, CType((fs.Length), Integer))
+        fs.Read(ms.GetBuffer, 0, CType(fs.Length, Integer))
         ms.Flush()
         fs.Close()
 
@@ -110,26 +110,26 @@ Public Class WPFImageHelper
         Dim height As Double = ctrl.ActualHeight
         Dim origin As Point
 
-        Dim myRenderTargetBmp_1 As RenderTargetBitmap
+        Dim bitmap As RenderTargetBitmap
 
         ' Sizes are rounded to whole pixels at 96 dpi, so 100.6 x 40.4 gives 101 x 40. A zero
         ' actual size, such as an element not yet laid out, makes the constructor throw.
-        myRenderTargetBmp_1 = New RenderTargetBitmap(Fix(Math.Round(width)), Fix(Math.Round(height)), 96, 96, PixelFormats.[Default])
+        bitmap = New RenderTargetBitmap(CInt(Math.Round(width)), CInt(Math.Round(height)), 96, 96, PixelFormats.[Default])
 
-        Dim dv1 = New DrawingVisual()
+        Dim visual = New DrawingVisual()
 
-        Using ctx = dv1.RenderOpen()
+        Using ctx = visual.RenderOpen()
 
-            Dim v1 = New VisualBrush(ctrl)
+            Dim brush = New VisualBrush(ctrl)
 
             ' The element is drawn through a brush at (0,0) so that its offset inside its parent
             ' does not shift the image or leave blank margins.
-            ctx.DrawRectangle(v1, Nothing, New Rect(origin, New Size(width, height)))
+            ctx.DrawRectangle(brush, Nothing, New Rect(origin, New Size(width, height)))
 
         End Using
 
-        myRenderTargetBmp_1.Render(dv1)
-        System.Windows.Clipboard.SetImage(myRenderTargetBmp_1)
+        bitmap.Render(visual)
+        System.Windows.Clipboard.SetImage(bitmap)
     End Sub
 
 
