@@ -10,7 +10,7 @@ Imports System.Windows.Threading
 Public Class Timer
     Private WithEvents _timer As DispatcherTimer = New DispatcherTimer With {.Interval = TimeSpan.FromSeconds(1)}
     Private _startTime As DateTime = Now
-    Private _elapsedTime As TimeSpan = TimeSpan.FromMilliseconds(0)
+    Private _elapsedTime As TimeSpan = TimeSpan.Zero
     Private _TargetTime As TimeSpan = TimeSpan.Zero
 
     Public Event TimerFinished(ByVal sender As Object, ByVal e As EventArgs)
@@ -49,7 +49,7 @@ Public Class Timer
     End Sub
     Public Sub Reset()
         Me._startTime = Now
-        Me._elapsedTime = TimeSpan.FromMilliseconds(0)
+        Me._elapsedTime = TimeSpan.Zero
     End Sub
 
     Private Sub _timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
