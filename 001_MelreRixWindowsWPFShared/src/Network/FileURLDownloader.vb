@@ -181,19 +181,19 @@ Public Class FileURLDownloader
     Private Async Sub ExecuteFile()
         If Not File.Exists(Me.FileName) Then Exit Sub
 
-        Dim _process As Process = Nothing
+        Dim executedProcess As Process = Nothing
 
         Try
-            _process = New Process
-            With _process.StartInfo
+            executedProcess = New Process
+            With executedProcess.StartInfo
                 .FileName = Me.FileName
                 .UseShellExecute = True
                 .WorkingDirectory = Path.GetDirectoryName(Me.FileName)
 
             End With
 
-            If _process.Start Then
-                If Me.IsWaitingForExecutedProcess Then Await _process.WaitForExitAsync()
+            If executedProcess.Start Then
+                If Me.IsWaitingForExecutedProcess Then Await executedProcess.WaitForExitAsync()
 
                 RaiseEvent DownloadedFileExecutionCompleted(Me, New EventArgs)
             Else
@@ -205,7 +205,7 @@ Public Class FileURLDownloader
             RaiseEvent DownloadedFileExecutionFailed(Me, New DownloadedFileExecutionFailedEventArgs(ex))
 
         Finally
-            If _process IsNot Nothing Then _process.Dispose()
+            If executedProcess IsNot Nothing Then executedProcess.Dispose()
         End Try
 
     End Sub
